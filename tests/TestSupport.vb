@@ -1,0 +1,55 @@
+Imports System.IO
+Imports System.Reflection
+
+''' <summary>
+''' Runs the program as a user does: the stand-in's settings, the main window, its clicks, and
+''' the message boxes that answer them.
+''' </summary>
+Public Module TestSupport
+    ''' <summary>Texts of the message boxes closed by AnswerMessageBoxes, oldest first.</summary>
+    Public ReadOnly Messages As New List(Of String)
+    Private WithEvents answerTimer As New Timer With {.Interval = 50}
+
+    ''' <summary>Writes the stand-in's settings file (one line a string) and points ADIS_STANDIN at it.</summary>
+    Public Sub UseStandIn(ByVal ParamArray lines As String())
+        Dim fileName As String = Path.Combine(Path.GetTempPath(), "adis_test.standin")
+        File.WriteAllLines(fileName, lines)
+        Environment.SetEnvironmentVariable("ADIS_STANDIN", fileName)
+    End Sub
+
+    Public ReadOnly Property Main As FormMain
+        Get
+            Return Vibration_Evaluation.My.MyProject.Forms.FormMain
+        End Get
+    End Property
+
+    ''' <summary>Chooses the device in the main window and presses Connect, answering any message box.</summary>
+    Public Function Connect(ByVal device As ControlType) As FormMain
+        Messages.Clear()
+        Main.Show()
+        Main.cbxDevice.SelectedIndex = device
+        AnswerMessageBoxes()
+        Main.ButtonConnect.PerformClick()
+        Return Main
+    End Function
+
+    ''' <summary>From now on, each message box that opens is read and closed with OK.</summary>
+    Public Sub AnswerMessageBoxes()
+        answerTimer.Start()
+    End Sub
+
+    Private Sub answerTimer_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles answerTimer.Tick
+        For Each form As Form In Application.OpenForms.Cast(Of Form)().ToList()
+            If form.GetType().Name.Contains("MessageBox") AndAlso form.Visible Then
+                Dim textField As FieldInfo = form.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
+                Messages.Add(CStr(textField.GetValue(form)))
+                form.DialogResult = DialogResult.OK
+            End If
+        Next
+    End Sub
+
+    ''' <summary>Reads a register of the connected device through the program's own register access.</summary>
+    Public Function DeviceRegister(ByVal label As String) As UInteger
+        Return Dut.ReadUnsigned(Reg(label))
+    End Function
+End Module
