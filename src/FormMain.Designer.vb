@@ -20,6 +20,7 @@ Partial Class FormMain
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Me.MenuStrip1 = New System.Windows.Forms.MenuStrip
+        Me.SaveToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
         Me.NetworkToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
         Me.AlarmsToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
         Me.DemoToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
@@ -27,6 +28,8 @@ Partial Class FormMain
         Me.cbxDevice = New System.Windows.Forms.ComboBox
         Me.ButtonConnect = New System.Windows.Forms.Button
         Me.cbxMode = New System.Windows.Forms.ComboBox
+        Me.ButtonStart = New System.Windows.Forms.Button
+        Me.ButtonStop = New System.Windows.Forms.Button
         Me.plotArea = New System.Windows.Forms.PictureBox
         Me.MenuStrip1.SuspendLayout()
         CType(Me.plotArea, System.ComponentModel.ISupportInitialize).BeginInit()
@@ -34,10 +37,15 @@ Partial Class FormMain
         '
         'MenuStrip1
         '
-        Me.MenuStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.NetworkToolStripMenuItem, Me.AlarmsToolStripMenuItem, Me.DemoToolStripMenuItem})
+        Me.MenuStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.SaveToolStripMenuItem, Me.NetworkToolStripMenuItem, Me.AlarmsToolStripMenuItem, Me.DemoToolStripMenuItem})
         Me.MenuStrip1.Location = New System.Drawing.Point(0, 0)
         Me.MenuStrip1.Name = "MenuStrip1"
         Me.MenuStrip1.Size = New System.Drawing.Size(640, 24)
+        '
+        'SaveToolStripMenuItem
+        '
+        Me.SaveToolStripMenuItem.Name = "SaveToolStripMenuItem"
+        Me.SaveToolStripMenuItem.Text = "Save"
         '
         'NetworkToolStripMenuItem
         '
@@ -86,6 +94,22 @@ Partial Class FormMain
         Me.cbxMode.TabIndex = 2
         Me.cbxMode.Visible = False
         '
+        'ButtonStart
+        '
+        Me.ButtonStart.Location = New System.Drawing.Point(445, 32)
+        Me.ButtonStart.Name = "ButtonStart"
+        Me.ButtonStart.Size = New System.Drawing.Size(75, 23)
+        Me.ButtonStart.TabIndex = 3
+        Me.ButtonStart.Text = "Start"
+        '
+        'ButtonStop
+        '
+        Me.ButtonStop.Location = New System.Drawing.Point(530, 32)
+        Me.ButtonStop.Name = "ButtonStop"
+        Me.ButtonStop.Size = New System.Drawing.Size(75, 23)
+        Me.ButtonStop.TabIndex = 4
+        Me.ButtonStop.Text = "Stop"
+        '
         'plotArea
         '
         Me.plotArea.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
@@ -103,6 +127,8 @@ Partial Class FormMain
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(640, 440)
         Me.Controls.Add(Me.plotArea)
+        Me.Controls.Add(Me.ButtonStop)
+        Me.Controls.Add(Me.ButtonStart)
         Me.Controls.Add(Me.cbxMode)
         Me.Controls.Add(Me.ButtonConnect)
         Me.Controls.Add(Me.cbxDevice)
@@ -119,6 +145,7 @@ Partial Class FormMain
 
     End Sub
     Friend WithEvents MenuStrip1 As System.Windows.Forms.MenuStrip
+    Friend WithEvents SaveToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents NetworkToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents AlarmsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents DemoToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
@@ -126,5 +153,7 @@ Partial Class FormMain
     Friend WithEvents cbxDevice As System.Windows.Forms.ComboBox
     Friend WithEvents ButtonConnect As System.Windows.Forms.Button
     Friend WithEvents cbxMode As System.Windows.Forms.ComboBox
+    Friend WithEvents ButtonStart As System.Windows.Forms.Button
+    Friend WithEvents ButtonStop As System.Windows.Forms.Button
     Friend WithEvents plotArea As System.Windows.Forms.PictureBox
 End Class

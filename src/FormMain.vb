@@ -3,6 +3,7 @@ Public Class FormMain
     ' base members, so calls must reach the connected class's own members.
     Friend DUTcommand As Object
     Private showingMode As Boolean = False
+    Private stopRequested As Boolean = False
     ' X, Y and Z of the last PlotData, as drawn.
     Friend plotSeries As Double()() = {}
 
@@ -85,6 +86,84 @@ Public Class FormMain
     Private Sub cbxMode_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbxMode.SelectedIndexChanged
         If showingMode Or cbxMode.SelectedItem Is Nothing Then Exit Sub
         DUTcommand.RecordMode = cbxMode.SelectedItem.ToString
+    End Sub
+
+    ''' <summary>
+    ''' Captures in the chosen mode and plots it; an automatic mode goes on until Stop.
+    ''' </summary>
+    Private Sub ButtonStart_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonStart.Click
+        If DUTcommand Is Nothing Or cbxMode.SelectedItem Is Nothing Then Exit Sub
+        Dim mode As String = cbxMode.SelectedItem.ToString
+        Dim repeats As Boolean = (mode = "Automatic FFT")
+        stopRequested = False
+        ButtonStart.Enabled = False
+        DUTcommand.RecordMode = mode
+        If TypeOf DUTcommand Is adis16223control Then
+            ' Reads the buffers and plots by itself.
+            DUTcommand.startStop("Start", mode)
+        ElseIf TypeOf DUTcommand Is adis16227control Then
+            DUTcommand.AquireBufData()
+            DUTcommand.AutoModeOne = repeats
+            PlotCaptures(Function() DUTcommand.WaitForCapture(), repeats)
+        ElseIf TypeOf DUTcommand Is adis16228control Then
+            DUTcommand.writeCommand("Record start/stop")
+            If mode = "Real Time" Then
+                DUTcommand.waitForRealTimeDataREADYPIN()
+                PlotData()
+            Else
+                PlotCaptures(Function()
+                                 If Not DUTcommand.waitForGPIO2Levels() Then Return False
+                                 DUTcommand.ReadBuffers()
+                                 Return True
+                             End Function, repeats)
+            End If
+        ElseIf mode = "Real Time" Then
+            DUTcommand.RealTimeSamplingInitialize()
+            DUTcommand.waitForRealTimeData()
+            PlotData()
+        Else
+            DUTcommand.AquireBufDataFFT()
+            PlotCaptures(Function() DUTcommand.WaitForCapture(), repeats)
+        End If
+        ButtonStart.Enabled = True
+    End Sub
+
+    ''' <summary>
+    ''' Plots each capture that captured reports; when it repeats, clicks are taken between
+    ''' captures so that Stop can be pressed.
+    ''' </summary>
+    Private Sub PlotCaptures(ByVal captured As Func(Of Boolean), ByVal repeats As Boolean)
+        Do While captured()
+            PlotData()
+            Application.DoEvents()
+            If Not repeats Or stopRequested Then Exit Do
+        Loop
+    End Sub
+
+    Private Sub ButtonStop_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonStop.Click
+        If DUTcommand Is Nothing Then Exit Sub
+        stopRequested = True
+        If TypeOf DUTcommand Is adis16223control Then
+            DUTcommand.startStop("Stop", cbxMode.SelectedItem)
+        ElseIf TypeOf DUTcommand Is adis16228control Then
+            DUTcommand.DrWaitCancel = True
+        Else
+            DUTcommand.CancelOp()
+        End If
+    End Sub
+
+    Private Sub SaveToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SaveToolStripMenuItem.Click
+        If DUTcommand Is Nothing Then Exit Sub
+        Using dialog As New SaveFileDialog With {.Filter = "Text files (*.txt)|*.txt|All files (*.*)|*.*"}
+            If dialog.ShowDialog(Me) = DialogResult.OK Then SaveDataLog(dialog.FileName)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Writes the connected device's data log, a line each.
+    ''' </summary>
+    Friend Sub SaveDataLog(ByVal fileName As String)
+        File.WriteAllLines(fileName, CType(DUTcommand.GetDataLogText(","), List(Of String)))
     End Sub
 
     ''' <summary>

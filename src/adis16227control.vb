@@ -535,6 +535,7 @@ Public Class adis16227control
     Public Overrides Function GetDataLogText(ByVal delim As String) As List(Of String)
         Dim tmp16 As UInteger
         Dim valList As New List(Of String)
+        tmp16 = DUT.ReadUnsigned(Reg("REC_INFO"))
         valList.Add("REC_INFO1" & delim & tmp16.ToString)
         tmp16 = DUT.ReadUnsigned(Reg("STATUS"))
         valList.Add("DIAG_STAT" & delim & tmp16.ToString)

@@ -5,7 +5,9 @@
 '   REC_CTRL = 0x0400             a register's starting value (page 0: the device, or the ADIS16000 base)
 '   sensor = 1, 3, joined         ADIS16000 only: a sensor with network ID 1 (0: none), radio channel 3, joined or left
 '   sensor.REC_CTRL1 = 0x0001     starting value of a register on every listed sensor
-Imports System.IO
+'   X = 100, -20, 3               raw samples that the X (Y, Z) buffer holds after each capture
+' A capture starts on the record command and lasts CaptureMs; the data-ready pin follows it by
+' the clock. Automatic and real-time modes repeat captures until they are stopped.
 Imports RegMapClasses
 
 Namespace AdisApi
@@ -17,6 +19,13 @@ Namespace AdisApi
             Public ReadOnly Registers As New Dictionary(Of String, UInteger)(StringComparer.OrdinalIgnoreCase)
             Public Property Id As Integer
             Public Property Joined As Boolean
+            ' A run of captures: started by the record command, repeating in automatic modes.
+            Public Running As Boolean
+            ' Escaped in an automatic mode: no more captures until the record command ends the run.
+            Public Halted As Boolean
+            Public CaptureStart As Long
+            Public ReadOnly Buffers As UInteger()() = {New UInteger() {}, New UInteger() {}, New UInteger() {}}
+            Public ReadOnly Positions As Integer() = {0, 0, 0}
 
             Public Function Value(ByVal label As String) As UInteger
                 Dim v As UInteger = 0
@@ -25,9 +34,14 @@ Namespace AdisApi
             End Function
         End Class
 
+        Public Const CaptureMs As Integer = 150
+        Public Const IdleMs As Integer = 150
+        Private ReadOnly _clock As Stopwatch = Stopwatch.StartNew()
+
         Public ReadOnly Property Product As Integer
         Public ReadOnly Property Main As New Unit
         Public ReadOnly Property Sensors As New List(Of Unit)
+        Public ReadOnly Property Samples As UInteger()() = {New UInteger() {}, New UInteger() {}, New UInteger() {}}
 
         Public Sub New(ByVal settingsFile As String)
             Dim sensorValues As New Dictionary(Of String, UInteger)
@@ -44,6 +58,8 @@ Namespace AdisApi
                     Sensors.Add(sensor)
                 ElseIf key.StartsWith("sensor.", StringComparison.OrdinalIgnoreCase) Then
                     sensorValues(key.Substring(7)) = CUInt(DataFile.ParseNumber(value))
+                ElseIf AxisOf(key & "_BUF") >= 0 Then
+                    Samples(AxisOf(key & "_BUF")) = value.Split(","c).Select(Function(v) CUInt(DataFile.ParseNumber(v) And &HFFFF)).ToArray()
                 Else
                     Main.Registers(key) = CUInt(DataFile.ParseNumber(value))
                 End If
@@ -61,6 +77,77 @@ Namespace AdisApi
             Return Sensors.FirstOrDefault(Function(s) s.Joined AndAlso s.Id = page)
         End Function
 
+        ''' <summary>The units that capture: the device itself, or the ADIS16000's sensors.</summary>
+        Private ReadOnly Property Capturers As IEnumerable(Of Unit)
+            Get
+                If Product = 16000 Then Return Sensors
+                Return {Main}
+            End Get
+        End Property
+
+        ''' <summary>X, Y or Z (0, 1, 2) for a buffer register, else -1.</summary>
+        Private Shared Function AxisOf(ByVal label As String) As Integer
+            Dim index As Integer = Array.IndexOf({"X_BUF", "Y_BUF", "Z_BUF", "CAPT_BUFX", "CAPT_BUFY", "CAPT_BUFZ"}, label.ToUpperInvariant())
+            Return If(index < 0, -1, index Mod 3)
+        End Function
+
+        Private ReadOnly Property ModeRegister As String
+            Get
+                Return If(Product = 16223, "CAPT_CTRL", If(Product = 16227, "REC_CTRL", "REC_CTRL1"))
+            End Get
+        End Property
+
+        ''' <summary>The record mode: REC_CTRL(1) bits 1:0, or the ADIS16223's CAPT_CTRL bits 3:2.</summary>
+        Private Function ModeOf(ByVal u As Unit) As UInteger
+            If Product = 16223 Then Return (u.Value(ModeRegister) >> 2) And 3UI
+            Return u.Value(ModeRegister) And 3UI
+        End Function
+
+        ''' <summary>Automatic (1) repeats, and so does real time (3), which the ADIS16223 lacks.</summary>
+        Private Function Repeats(ByVal u As Unit) As Boolean
+            Dim mode As UInteger = ModeOf(u)
+            Return mode = 1 Or (mode = 3 And Product <> 16223)
+        End Function
+
+        ''' <summary>From one capture's start to the next: UPDT_INTERVAL in INTERVAL_SCL units, at least a capture and a pause.</summary>
+        Private Function PeriodMs(ByVal u As Unit) As Double
+            Dim unitMs As Double() = {0.03052, 0.488, 7.8125, 1000}
+            Return Math.Max(CaptureMs + IdleMs, u.Value("UPDT_INTERVAL") * unitMs(CInt(u.Value("INTERVAL_SCL") And 3UI)))
+        End Function
+
+        Private Sub StartRun(ByVal u As Unit)
+            u.Running = True
+            u.Halted = False
+            u.CaptureStart = _clock.ElapsedMilliseconds
+        End Sub
+
+        ''' <summary>Brings a unit up to the clock: each capture that has ended fills the buffers.</summary>
+        Private Sub Update(ByVal u As Unit)
+            Do While u.Running AndAlso Not u.Halted AndAlso _clock.ElapsedMilliseconds >= u.CaptureStart + CaptureMs
+                For axis As Integer = 0 To 2
+                    u.Buffers(axis) = CType(Samples(axis).Clone(), UInteger())
+                    u.Positions(axis) = 0
+                Next
+                ' The record tells the range that was set.
+                If Product = 16227 Then
+                    u.Registers("REC_INFO") = u.Value("REC_CTRL")
+                Else
+                    u.Registers("REC_INFO1") = u.Value("REC_CTRL1")
+                End If
+                If Product = 16000 Then Main.Registers("STATUS_16K") = Main.Value("STATUS_16K") Or CUInt(1 << (7 + u.Id))
+                If Repeats(u) Then
+                    u.CaptureStart += CLng(PeriodMs(u))
+                Else
+                    u.Running = False
+                End If
+            Loop
+        End Sub
+
+        Private Function Busy(ByVal u As Unit) As Boolean
+            Update(u)
+            Return u.Running AndAlso Not u.Halted AndAlso _clock.ElapsedMilliseconds >= u.CaptureStart
+        End Function
+
         Public Function Read(ByVal page As UInteger, ByVal label As String) As UInteger
             Select Case label.ToUpperInvariant()
                 Case "PROD_ID", "PROD_ID_16K"
@@ -75,24 +162,87 @@ Namespace AdisApi
                     Return bits
             End Select
             Dim target As Unit = UnitAt(page)
-            Return If(target Is Nothing, 0UI, target.Value(label))
+            If target Is Nothing Then Return 0
+            Update(target)
+            ' Successive reads of a buffer return successive samples.
+            Dim axis As Integer = AxisOf(label)
+            If axis >= 0 Then
+                Dim position As Integer = target.Positions(axis)
+                target.Positions(axis) += 1
+                Return If(position < target.Buffers(axis).Length, target.Buffers(axis)(position), 0UI)
+            End If
+            ' STATUS bit 7 reads set while no capture runs.
+            If label.Equals("STATUS", StringComparison.OrdinalIgnoreCase) And Not (target.Running And Not target.Halted) Then
+                Return target.Value(label) Or &H80UI
+            End If
+            Return target.Value(label)
         End Function
 
         ''' <summary>A write to the page of a sensor that is not joined reaches nothing.</summary>
         Public Sub Write(ByVal page As UInteger, ByVal label As String, ByVal value As UInteger)
             Dim target As Unit = UnitAt(page)
-            If target IsNot Nothing Then target.Registers(label) = value
+            If target Is Nothing Then Exit Sub
+            Update(target)
+            ' A change of record mode ends a run.
+            If label.Equals(ModeRegister, StringComparison.OrdinalIgnoreCase) AndAlso value <> target.Value(label) Then
+                target.Running = False
+            End If
+            target.Registers(label) = value
+            Select Case label.ToUpperInvariant()
+                Case "BUF_PNTR"
+                    For axis As Integer = 0 To 2
+                        target.Positions(axis) = CInt(value)
+                    Next
+                Case "GLOB_CMD", "COMMAND"
+                    ' The record command starts a run, or ends the one that runs.
+                    If (value And &H800UI) <> 0 Then
+                        If target.Running Then target.Running = False Else StartRun(target)
+                    End If
+                    target.Registers(label) = 0
+                Case "COMMAND_S"
+                    ' The stop gate.
+                    If value = &H800UI Then target.Running = False
+                    target.Registers(label) = 0
+                Case "COMMAND_16K"
+                    Command16K(value)
+                    target.Registers(label) = 0
+            End Select
         End Sub
 
+        ''' <summary>The ADIS16000 base's commands.</summary>
+        Private Sub Command16K(ByVal value As UInteger)
+            Select Case value
+                Case &H2UI
+                    ' Trigger: every joined sensor starts capturing.
+                    For Each sensor In Sensors.Where(Function(s) s.Joined)
+                        StartRun(sensor)
+                    Next
+                Case &H10UI
+                    Main.Registers("STATUS_16K") = 0
+            End Select
+        End Sub
+
+        ''' <summary>The escape byte ends a capture; in an automatic mode the run waits, halted, for the record command.</summary>
         Public Sub WriteByte(ByVal address As UInteger, ByVal value As UInteger)
+            If address = &HE8 And value = &HE8 Then
+                For Each u In Capturers
+                    Update(u)
+                    If u.Running And ModeOf(u) = 1 Then u.Halted = True Else u.Running = False
+                Next
+            End If
         End Sub
 
-        ''' <summary>The data-ready pin; no capture runs yet, so it stays at its idle level.</summary>
+        ''' <summary>The data-ready pin (DIO2): high while a capture runs; the ADIS16000's is low while any sensor captures.</summary>
         Public Function PinLevel(ByVal bit As Integer) As Boolean
-            Return Product = 16000
+            Dim capturing As Boolean = Capturers.ToList().Exists(Function(u) Busy(u))
+            Return If(Product = 16000, Not capturing, capturing)
         End Function
 
+        ''' <summary>Data ready: waits until no capture runs.</summary>
         Public Sub WaitDataReady()
+            Do While Capturers.ToList().Exists(Function(u) Busy(u))
+                Threading.Thread.Sleep(1)
+            Loop
         End Sub
     End Class
 End Namespace
