@@ -28,6 +28,25 @@ Public Class CaptureTests
         form.ButtonStop.PerformClick()
     End Sub
 
+    ''' <summary>Each range code (REC_CTRL bits 11:10, copied to the record) has its own divisor, doubled in the FFT modes.</summary>
+    <Theory>
+    <InlineData(ControlType.ADIS16000, "Manual Time Capture", "sensor.REC_CTRL1 = 0x0000", 1)>
+    <InlineData(ControlType.ADIS16000, "Manual Time Capture", "sensor.REC_CTRL1 = 0x0400", 2)>
+    <InlineData(ControlType.ADIS16000, "Manual Time Capture", "sensor.REC_CTRL1 = 0x0C00", 20)>
+    <InlineData(ControlType.ADIS16000, "Manual FFT", "sensor.REC_CTRL1 = 0x0C00", 40)>
+    <InlineData(ControlType.ADis16227, "Manual Time Capture", "REC_CTRL = 0x0000", 70)>
+    <InlineData(ControlType.ADis16227, "Manual Time Capture", "REC_CTRL = 0x0C00", 1)>
+    <InlineData(ControlType.ADis16227, "Manual FFT", "REC_CTRL = 0x0C00", 2)>
+    <InlineData(ControlType.ADis16228, "Manual Time Capture", "REC_CTRL1 = 0x0000", 1)>
+    <InlineData(ControlType.ADis16228, "Manual Time Capture", "REC_CTRL1 = 0x0800", 4)>
+    <InlineData(ControlType.ADis16228, "Manual Time Capture", "REC_CTRL1 = 0x0C00", 20)>
+    <InlineData(ControlType.ADis16228, "Manual FFT", "REC_CTRL1 = 0x0C00", 40)>
+    Public Sub RangeCodes_SetTheDivisor(ByVal device As ControlType, ByVal mode As String, ByVal range As String, ByVal divisor As Double)
+        Dim form As FormMain = Capture(device, mode, range, "X = 280")
+
+        Assert.Equal(280 / divisor, form.plotSeries(0)(0), 6)
+    End Sub
+
     <Theory>
     <InlineData(ControlType.ADis16223, "Automatic")>
     <InlineData(ControlType.ADis16227, "Automatic FFT")>
