@@ -152,6 +152,16 @@ Public Class FormMain
         End If
     End Sub
 
+    ''' <summary>
+    ''' The ADIS16000 network, through FormNetwork's default instance, which the channel forms
+    ''' update; a new one opens each time.
+    ''' </summary>
+    Private Sub NetworkToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles NetworkToolStripMenuItem.Click
+        If DUTcommand Is Nothing Then Exit Sub
+        FormNetwork.ShowDialog(CType(DUTcommand, adisVibeControlBase))
+        FormNetwork.Dispose()
+    End Sub
+
     Private Sub SaveToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SaveToolStripMenuItem.Click
         If DUTcommand Is Nothing Then Exit Sub
         Using dialog As New SaveFileDialog With {.Filter = "Text files (*.txt)|*.txt|All files (*.*)|*.*"}

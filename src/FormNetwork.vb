@@ -40,6 +40,8 @@ Public Class FormNetwork
         dg1.Rows.Add()
         dg1.Rows.Add()
 
+        ' Mono's DataGridView does not fill in the colors and font that a new style leaves unset.
+        dgCellStyle.ApplyStyle(dg1.DefaultCellStyle)
         dgCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
         dg1.DefaultCellStyle = dgCellStyle
         dg1.ColumnHeadersVisible = False

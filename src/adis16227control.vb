@@ -665,20 +665,20 @@ Public Class adis16227control
     Public Overridable Sub configDataReady()
 
     End Sub
-    Public Shadows Sub SensorAdd(ByVal sNum As Integer)
+    Public Overrides Sub SensorAdd(ByVal sNum As Integer)
         MsgBox("adis16228 cannot add sensors", MsgBoxStyle.Critical)
     End Sub
 
-    Public Shadows Sub SensorRemovePreserveID(ByVal sNum As Integer)
+    Public Overrides Sub SensorRemovePreserveID(ByVal sNum As Integer)
 
         MsgBox("adis16228 cannot remove sensors", MsgBoxStyle.Critical)
     End Sub
 
-    Public Shadows Sub SensorEraseNetID(ByVal sNum As Integer)
+    Public Overrides Sub SensorEraseNetID(ByVal sNum As Integer)
         MsgBox("adis16228 cannot release sensors", MsgBoxStyle.Critical)
     End Sub
 
-    Public Shadows Sub SensorDetectAll()
+    Public Overrides Sub SensorDetectAll()
         MsgBox("adis16228 cannot detect all sensors", MsgBoxStyle.Critical)
     End Sub
 End Class

@@ -37,6 +37,8 @@ Namespace AdisApi
         Public Const CaptureMs As Integer = 150
         Public Const IdleMs As Integer = 150
         Private ReadOnly _clock As Stopwatch = Stopwatch.StartNew()
+        ' After COMMAND_16K 0x0001, the next COMMAND_DATA_BUF write names the new sensor's ID.
+        Private _pairing As Boolean
 
         Public ReadOnly Property Product As Integer
         Public ReadOnly Property Main As New Unit
@@ -204,14 +206,50 @@ Namespace AdisApi
                     If value = &H800UI Then target.Running = False
                     target.Registers(label) = 0
                 Case "COMMAND_16K"
-                    Command16K(value)
+                    Command16K(value, target.Value("COMMAND_DATA_BUF"))
                     target.Registers(label) = 0
+                Case "COMMAND_DATA_BUF"
+                    If _pairing Then PairNewSensor(CInt(value))
             End Select
         End Sub
 
-        ''' <summary>The ADIS16000 base's commands.</summary>
-        Private Sub Command16K(ByVal value As UInteger)
+        ''' <summary>A radio channel: bits 8-13 of TX_POWER_CTRL_16K (the base) or TX_POWER_CTRL_S (a sensor).</summary>
+        Private Shared Function Channel(ByVal txPowerCtrl As UInteger) As UInteger
+            Return (txPowerCtrl >> 8) And &H3FUI
+        End Function
+
+        Private Function OnBaseChannel(ByVal sensor As Unit) As Boolean
+            Return Channel(sensor.Value("TX_POWER_CTRL_S")) = Channel(Main.Value("TX_POWER_CTRL_16K"))
+        End Function
+
+        ''' <summary>A sensor with no ID on the base's channel takes the ID and joins.</summary>
+        Private Sub PairNewSensor(ByVal id As Integer)
+            _pairing = False
+            Dim sensor As Unit = Sensors.FirstOrDefault(Function(s) s.Id = 0 AndAlso OnBaseChannel(s))
+            If sensor IsNot Nothing Then
+                sensor.Id = id
+                sensor.Joined = True
+            End If
+        End Sub
+
+        ''' <summary>The ADIS16000 base's commands; network commands act on the sensor ID in COMMAND_DATA_BUF.</summary>
+        Private Sub Command16K(ByVal value As UInteger, ByVal id As UInteger)
+            Dim sensor As Unit = Sensors.FirstOrDefault(Function(s) s.Id <> 0 AndAlso s.Id = id)
             Select Case value
+                Case &H2000UI
+                    ' Join, if on the base's channel.
+                    If sensor IsNot Nothing AndAlso OnBaseChannel(sensor) Then sensor.Joined = True
+                Case &H100UI
+                    ' Leave, keeping the ID.
+                    If sensor IsNot Nothing Then sensor.Joined = False
+                Case &H8000UI
+                    ' Leave and forget the ID.
+                    If sensor IsNot Nothing Then
+                        sensor.Joined = False
+                        sensor.Id = 0
+                    End If
+                Case &H1UI
+                    _pairing = True
                 Case &H2UI
                     ' Trigger: every joined sensor starts capturing.
                     For Each sensor In Sensors.Where(Function(s) s.Joined)

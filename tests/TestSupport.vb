@@ -44,8 +44,24 @@ Public Module TestSupport
                 Dim textField As FieldInfo = form.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
                 Messages.Add(CStr(textField.GetValue(form)))
                 form.DialogResult = DialogResult.OK
+            ElseIf form.Text = "ADIS16000 Network" AndAlso form.Visible Then
+                ' FormNetwork's own message box.
+                Messages.Add(form.Controls.OfType(Of Label)().First().Text)
+                form.DialogResult = DialogResult.OK
             End If
         Next
+    End Sub
+
+    ''' <summary>Runs the script on the form of type T once it is shown (as a modal dialog, for example).</summary>
+    Public Sub OnceShown(Of T As Form)(ByVal script As Action(Of T))
+        Dim watch As New Timer With {.Interval = 50}
+        AddHandler watch.Tick, Sub()
+                                   Dim shown As T = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(f) f.Visible)
+                                   If shown Is Nothing Then Exit Sub
+                                   watch.Stop()
+                                   script(shown)
+                               End Sub
+        watch.Start()
     End Sub
 
     ''' <summary>Reads a register of the connected device through the program's own register access.</summary>
