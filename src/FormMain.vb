@@ -4,6 +4,7 @@ Public Class FormMain
     Friend DUTcommand As Object
     Private showingMode As Boolean = False
     Private stopRequested As Boolean = False
+    Private demoRunning As Boolean = False
     ' X, Y and Z of the last PlotData, as drawn.
     Friend plotSeries As Double()() = {}
 
@@ -143,7 +144,9 @@ Public Class FormMain
     Private Sub ButtonStop_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonStop.Click
         If DUTcommand Is Nothing Then Exit Sub
         stopRequested = True
-        If TypeOf DUTcommand Is adis16223control Then
+        If demoRunning Then
+            DUTcommand.AutomaticModeStopAll()
+        ElseIf TypeOf DUTcommand Is adis16223control Then
             DUTcommand.startStop("Stop", cbxMode.SelectedItem)
         ElseIf TypeOf DUTcommand Is adis16228control Then
             DUTcommand.DrWaitCancel = True
@@ -160,6 +163,29 @@ Public Class FormMain
         If DUTcommand Is Nothing Then Exit Sub
         FormNetwork.ShowDialog(CType(DUTcommand, adisVibeControlBase))
         FormNetwork.Dispose()
+    End Sub
+
+    Private Sub AlarmsToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AlarmsToolStripMenuItem.Click
+        If DUTcommand Is Nothing Then Exit Sub
+        Using alarms As New FormAlarms(DUTcommand)
+            alarms.ShowDialog(Me)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' The ADIS16000's network automatic mode: the active sensors capture at the interval asked
+    ''' for, each capture plotted, until Stop.
+    ''' </summary>
+    Private Sub DemoToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DemoToolStripMenuItem.Click
+        If DUTcommand Is Nothing Then Exit Sub
+        Dim seconds As Integer
+        If Not Integer.TryParse(InputBox("Update interval in seconds", "Demo", "10"), seconds) Then Exit Sub
+        stopRequested = False
+        demoRunning = True
+        DUTcommand.PeriodicModeSet(seconds)
+        DUTcommand.Trigger()
+        PlotCaptures(Function() DUTcommand.WaitForNetCapture(), True)
+        demoRunning = False
     End Sub
 
     Private Sub SaveToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SaveToolStripMenuItem.Click

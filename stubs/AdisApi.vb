@@ -16,6 +16,8 @@ Namespace AdisApi
 
     ''' <summary>The SPI board, with the simulated device wired to it.</summary>
     Public Class AdisBase
+        ' The device stays wired while the program runs: connecting again finds it as it was left.
+        Private Shared ReadOnly Devices As New Dictionary(Of String, SimulatedDevice)
         Public ReadOnly Property Device As SimulatedDevice
 
         Public Sub New()
@@ -23,7 +25,11 @@ Namespace AdisApi
             If String.IsNullOrEmpty(settings) Then
                 Throw New InvalidOperationException("No device: set ADIS_STANDIN to a stand-in settings file.")
             End If
-            Device = New SimulatedDevice(settings)
+            settings = IO.Path.GetFullPath(settings)
+            If Not Devices.TryGetValue(settings, _Device) Then
+                _Device = New SimulatedDevice(settings)
+                Devices(settings) = _Device
+            End If
         End Sub
     End Class
 

@@ -26,6 +26,8 @@ Namespace AdisApi
             Public CaptureStart As Long
             Public ReadOnly Buffers As UInteger()() = {New UInteger() {}, New UInteger() {}, New UInteger() {}}
             Public ReadOnly Positions As Integer() = {0, 0, 0}
+            ' Alarm limits by ALM_PNTR (rate option * 256 + level), in AlarmLabels order.
+            Public ReadOnly Alarms As New Dictionary(Of UInteger, UInteger())
 
             Public Function Value(ByVal label As String) As UInteger
                 Dim v As UInteger = 0
@@ -37,6 +39,7 @@ Namespace AdisApi
         Public Const CaptureMs As Integer = 150
         Public Const IdleMs As Integer = 150
         Private ReadOnly _clock As Stopwatch = Stopwatch.StartNew()
+        Private Shared ReadOnly AlarmLabels As String() = {"ALM_F_LOW", "ALM_F_HIGH", "ALM_X_MAG1", "ALM_X_MAG2", "ALM_Y_MAG1", "ALM_Y_MAG2", "ALM_Z_MAG1", "ALM_Z_MAG2"}
         ' After COMMAND_16K 0x0001, the next COMMAND_DATA_BUF write names the new sensor's ID.
         Private _pairing As Boolean
 
@@ -200,10 +203,12 @@ Namespace AdisApi
                     If (value And &H800UI) <> 0 Then
                         If target.Running Then target.Running = False Else StartRun(target)
                     End If
+                    AlarmCommand(target, value)
                     target.Registers(label) = 0
                 Case "COMMAND_S"
                     ' The stop gate.
                     If value = &H800UI Then target.Running = False
+                    AlarmCommand(target, value)
                     target.Registers(label) = 0
                 Case "COMMAND_16K"
                     Command16K(value, target.Value("COMMAND_DATA_BUF"))
@@ -211,6 +216,19 @@ Namespace AdisApi
                 Case "COMMAND_DATA_BUF"
                     If _pairing Then PairNewSensor(CInt(value))
             End Select
+        End Sub
+
+        ''' <summary>0x1000 stores the alarm registers in the table at ALM_PNTR; 0x4000 loads them back.</summary>
+        Private Shared Sub AlarmCommand(ByVal u As Unit, ByVal value As UInteger)
+            Dim pointer As UInteger = u.Value("ALM_PNTR")
+            If value = &H1000UI Then u.Alarms(pointer) = AlarmLabels.Select(Function(l) u.Value(l)).ToArray()
+            If value = &H4000UI Then
+                Dim stored As UInteger() = Nothing
+                If Not u.Alarms.TryGetValue(pointer, stored) Then stored = New UInteger(AlarmLabels.Length - 1) {}
+                For i As Integer = 0 To AlarmLabels.Length - 1
+                    u.Registers(AlarmLabels(i)) = stored(i)
+                Next
+            End If
         End Sub
 
         ''' <summary>A radio channel: bits 8-13 of TX_POWER_CTRL_16K (the base) or TX_POWER_CTRL_S (a sensor).</summary>

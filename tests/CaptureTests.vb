@@ -53,23 +53,22 @@ Public Class CaptureTests
     <InlineData(ControlType.ADis16228, "Automatic FFT")>
     <InlineData(ControlType.ADIS16000, "Automatic FFT")>
     Public Sub AutomaticMode_CapturesUntilStopThenStops(ByVal device As ControlType, ByVal mode As String)
-        Dim plots As Integer = 0
-        Dim countPlot As PaintEventHandler = Sub(sender, e) plots += 1
+        Dim plots As New PlotWatcher
         Dim pressStop As New Timer With {.Interval = 100}
         AddHandler pressStop.Tick, Sub()
-                                       If plots >= 3 Then pressStop.Stop() : Main.ButtonStop.PerformClick()
+                                       If plots.Times.Count >= 3 Then pressStop.Stop() : Main.ButtonStop.PerformClick()
                                    End Sub
-        AddHandler Main.plotArea.Paint, countPlot
         pressStop.Start()
 
         Capture(device, mode, "X = 5, 6")
-        Dim plotsAtStop As Integer = plots
+        Dim plotsAtStop As Integer = plots.Times.Count
         Threading.Thread.Sleep(800)
         Application.DoEvents()
 
-        RemoveHandler Main.plotArea.Paint, countPlot
+        plots.StopWatching()
+        ' The ADIS16223's wait plots once more when Stop cancels it.
         Assert.InRange(plotsAtStop, 3, 4)
-        Assert.Equal(plotsAtStop, plots)
+        Assert.Equal(plotsAtStop, plots.Times.Count)
         Assert.NotEqual(0UI, DeviceRegister("STATUS") And &H80UI)
     End Sub
 

@@ -10,9 +10,9 @@ Public Module TestSupport
     Public ReadOnly Messages As New List(Of String)
     Private WithEvents answerTimer As New Timer With {.Interval = 50}
 
-    ''' <summary>Writes the stand-in's settings file (one line a string) and points ADIS_STANDIN at it.</summary>
+    ''' <summary>Writes a new stand-in settings file (one line a string) and points ADIS_STANDIN at it.</summary>
     Public Sub UseStandIn(ByVal ParamArray lines As String())
-        Dim fileName As String = Path.Combine(Path.GetTempPath(), "adis_test.standin")
+        Dim fileName As String = Path.Combine(Path.GetTempPath(), "adis_" & Guid.NewGuid().ToString() & ".standin")
         File.WriteAllLines(fileName, lines)
         Environment.SetEnvironmentVariable("ADIS_STANDIN", fileName)
     End Sub
@@ -63,6 +63,26 @@ Public Module TestSupport
                                End Sub
         watch.Start()
     End Sub
+
+    ''' <summary>Records the time (s) of each new plot that the main window draws, while watching.</summary>
+    Public Class PlotWatcher
+        Public ReadOnly Times As New List(Of Double)
+        Private ReadOnly clock As Stopwatch = Stopwatch.StartNew()
+        Private lastPlot As Double()() = Main.plotSeries
+
+        Public Sub New()
+            AddHandler Main.plotArea.Paint, AddressOf Painted
+        End Sub
+
+        Private Sub Painted(ByVal sender As Object, ByVal e As PaintEventArgs)
+            If Main.plotSeries IsNot lastPlot Then Times.Add(clock.Elapsed.TotalSeconds)
+            lastPlot = Main.plotSeries
+        End Sub
+
+        Public Sub StopWatching()
+            RemoveHandler Main.plotArea.Paint, AddressOf Painted
+        End Sub
+    End Class
 
     ''' <summary>Reads a register of the connected device through the program's own register access.</summary>
     Public Function DeviceRegister(ByVal label As String) As UInteger
