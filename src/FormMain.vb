@@ -228,7 +228,11 @@ Public Class FormMain
                     points.Add(New PointF(w * i / Math.Max(1, count - 1), CSng(h - h * (plotSeries(axis)(i) - low) / (high - low))))
                 End If
             Next
-            If points.Count > 1 Then e.Graphics.DrawLines(New Pen(colors(axis)), points.ToArray())
+            If points.Count > 1 Then
+                Using linePen As New Pen(colors(axis))
+                    e.Graphics.DrawLines(linePen, points.ToArray())
+                End Using
+            End If
         Next
     End Sub
 End Class

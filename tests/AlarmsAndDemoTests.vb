@@ -1,4 +1,5 @@
 ''' <summary>The main window's Alarms and Demo menu items.</summary>
+<Collection("Main window")>
 Public Class AlarmsAndDemoTests
 
     ''' <summary>Opens the alarms form from the menu and runs the script on it.</summary>

@@ -1,6 +1,7 @@
 Imports System.IO
 
 ''' <summary>Start, Stop and Save from the main window, for each device's capture path.</summary>
+<Collection("Main window")>
 Public Class CaptureTests
 
     ''' <summary>Connects on a stand-in holding these settings, chooses the mode and presses Start.</summary>

@@ -1,4 +1,5 @@
 ''' <summary>Connect to a device and choose its record mode, through the main window.</summary>
+<Collection("Main window")>
 Public Class ConnectTests
 
     <Theory>

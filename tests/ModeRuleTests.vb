@@ -1,4 +1,5 @@
 ''' <summary>The record mode rules that connecting and choosing a mode rest on.</summary>
+<Collection("Main window")>
 Public Class ModeRuleTests
 
     <Fact>

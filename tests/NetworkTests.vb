@@ -1,4 +1,5 @@
 ''' <summary>The ADIS16000 network forms, opened from the main window's Network menu.</summary>
+<Collection("Main window")>
 Public Class NetworkTests
     ' The base and sensors 1 and 2 on channel 3, sensor 4 on channel 7, a sensor with no ID on channel 3.
     Private ReadOnly network As String() = {"product = 16000", "TX_POWER_CTRL_16K = 0xC31F", "sensor = 1, 3, joined", "sensor = 2, 3, joined", "sensor = 4, 7, left", "sensor = 0, 3, left"}

@@ -89,3 +89,29 @@ Public Module TestSupport
         Return Dut.ReadUnsigned(Reg(label))
     End Function
 End Module
+
+''' <summary>The tests share the main window, one at a time.</summary>
+<CollectionDefinition("Main window")>
+Public Class MainWindowCollection
+    Implements ICollectionFixture(Of MainWindowFixture)
+End Class
+
+''' <summary>
+''' Disposes the windows while they can still be laid out: Mono's finalizers cannot dispose an
+''' owned window once the fonts are gone, which fails the run's end.
+''' </summary>
+Public Class MainWindowFixture
+    Implements IDisposable
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        GC.Collect()
+        GC.WaitForPendingFinalizers()
+        Vibration_Evaluation.My.MyProject.Forms.FormNetworkChannel.Dispose()
+        Vibration_Evaluation.My.MyProject.Forms.FormNetworkSearch.Dispose()
+        For Each form As Form In Application.OpenForms.Cast(Of Form)().ToList()
+            form.Dispose()
+        Next
+        GC.Collect()
+        GC.WaitForPendingFinalizers()
+    End Sub
+End Class
