@@ -11,6 +11,7 @@ Public Class FormMessage
         FormBorderStyle = FormBorderStyle.FixedDialog
         StartPosition = FormStartPosition.CenterScreen
         ControlBox = False
+        TopMost = True
         ClientSize = New Size(300, 80)
         labelMessage.Dock = DockStyle.Fill
         labelMessage.TextAlign = ContentAlignment.MiddleCenter
@@ -25,7 +26,7 @@ Public Class FormMessage
         Show()
         Dim waitEnd As DateTime = DateTime.Now.AddSeconds(seconds)
         Do While DateTime.Now < waitEnd
-            Refresh()
+            Application.DoEvents()
             Threading.Thread.Sleep(20)
         Loop
     End Sub

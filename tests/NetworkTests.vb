@@ -45,6 +45,38 @@ Public Class NetworkTests
     End Sub
 
     <Fact>
+    Public Sub AddSensor_ShowsItsMessageOnScreenWhileItWaits()
+        UseStandIn(network)
+        Connect(ControlType.ADIS16000)
+        ' Each tick reads the screen under the message's label: its text, when dark text pixels are there.
+        Dim onScreen As New List(Of String)
+        Dim look As New Timer With {.Interval = 200}
+        AddHandler look.Tick, Sub()
+                                  For Each message As FormMessage In Application.OpenForms.OfType(Of FormMessage)().Where(Function(m) m.Visible)
+                                      Dim label As Label = message.Controls.OfType(Of Label)().First()
+                                      Dim area As Drawing.Rectangle = label.RectangleToScreen(label.ClientRectangle)
+                                      Using shot As New Drawing.Bitmap(area.Width, area.Height), g As Drawing.Graphics = Drawing.Graphics.FromImage(shot)
+                                          g.CopyFromScreen(area.Location, Drawing.Point.Empty, area.Size)
+                                          Dim dark As Boolean = (From x In Enumerable.Range(0, area.Width), y In Enumerable.Range(0, area.Height)
+                                                                 Where shot.GetPixel(x, y).GetBrightness() < 0.3F).Any()
+                                          If dark Then onScreen.Add(label.Text)
+                                      End Using
+                                  Next
+                              End Sub
+        OnceShown(Of FormNetwork)(Sub(f)
+                                      look.Start()
+                                      Click(f, 5, f.ButtonAddSensor)
+                                      look.Stop()
+                                      f.DialogResult = DialogResult.OK
+                                  End Sub)
+
+        Main.NetworkToolStripMenuItem.PerformClick()
+
+        Assert.InRange(onScreen.Where(Function(text) text = "Setting up sensor #5 on the  network.").Count(), 10, 25)
+        Assert.Equal({"Sensor # ( 5 ) was added to the network"}, Messages)
+    End Sub
+
+    <Fact>
     Public Sub SetChannel_MovesTheActiveSensorsAndTheBase()
         UseStandIn(network)
         Connect(ControlType.ADIS16000)
