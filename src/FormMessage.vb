@@ -1,5 +1,5 @@
 ''' <summary>
-''' A small window that shows a message while the device works; the caller closes it.
+''' A small window that shows a message while the device works; it hides when the wait ends, and the caller closes it.
 ''' </summary>
 Public Class FormMessage
     Inherits Form
@@ -19,7 +19,7 @@ Public Class FormMessage
     End Sub
 
     ''' <summary>
-    ''' Shows the text for that many seconds, painting the window while it waits.
+    ''' Shows the text for that many seconds, painting the window while it waits, then hides the window.
     ''' </summary>
     Public Sub ShowMessage(ByVal message As String, ByVal seconds As Integer)
         labelMessage.Text = message
@@ -29,5 +29,6 @@ Public Class FormMessage
             Application.DoEvents()
             Threading.Thread.Sleep(20)
         Loop
+        Hide()
     End Sub
 End Class

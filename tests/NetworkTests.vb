@@ -45,11 +45,15 @@ Public Class NetworkTests
     End Sub
 
     <Fact>
-    Public Sub AddSensor_ShowsItsMessageOnScreenWhileItWaits()
+    Public Sub AddSensor_ShowsItsMessageOnScreenWhileItWaitsAndNoneAfter()
         UseStandIn(network)
         Connect(ControlType.ADIS16000)
         ' Each tick reads the screen under the message's label: its text, when dark text pixels are there.
+        ' Then it activates the network form, as a user's click on it does. With a window manager running,
+        ' the network form (a dialog) stays active, and Mono ignores the message's Close.
         Dim onScreen As New List(Of String)
+        Dim networkForm As FormNetwork = Nothing
+        Dim leftOnScreen As Integer = -1
         Dim look As New Timer With {.Interval = 200}
         AddHandler look.Tick, Sub()
                                   For Each message As FormMessage In Application.OpenForms.OfType(Of FormMessage)().Where(Function(m) m.Visible)
@@ -62,17 +66,30 @@ Public Class NetworkTests
                                           If dark Then onScreen.Add(label.Text)
                                       End Using
                                   Next
+                                  networkForm.Activate()
                               End Sub
         OnceShown(Of FormNetwork)(Sub(f)
+                                      networkForm = f
                                       look.Start()
                                       Click(f, 5, f.ButtonAddSensor)
                                       look.Stop()
+                                      leftOnScreen = Application.OpenForms.OfType(Of FormMessage)().Count(Function(m) m.Visible)
                                       f.DialogResult = DialogResult.OK
                                   End Sub)
 
-        Main.NetworkToolStripMenuItem.PerformClick()
+        ' The window manager of the README's start runs while the job does.
+        Using windowManager As Process = Process.Start("openbox")
+            Threading.Thread.Sleep(1000)
+            Try
+                Main.NetworkToolStripMenuItem.PerformClick()
+            Finally
+                windowManager.Kill()
+                windowManager.WaitForExit()
+            End Try
+        End Using
 
         Assert.InRange(onScreen.Where(Function(text) text = "Setting up sensor #5 on the  network.").Count(), 10, 25)
+        Assert.Equal(0, leftOnScreen)
         Assert.Equal({"Sensor # ( 5 ) was added to the network"}, Messages)
     End Sub
 
