@@ -119,7 +119,7 @@ Public Class adis16223control
                         writeCommand("Record start/stop")
                         DrPinWaitOneLevel()
                     Case "Extended"
-                        BufferWidth = 1024
+                        BufferWidth = CInt(3 * 1024)
                         writeCommand("Record start/stop")
                         DrPinWaitOneLevel()
                     Case Else

@@ -157,8 +157,10 @@ Public Class adis16227control
         If axisSelected = axis.x Then
             ' 256 * 29 / 64 = 116 samples.
             Sensor(SensorSelected).dataX = DUT.ReadScaledValue(Reg("X_BUF"), 256 * 29 / 64)
-        Else
+        ElseIf axisSelected = axis.y Then
             Sensor(SensorSelected).dataX = DUT.ReadScaledValue(Reg("Y_BUF"), 256 * 29 / 64)
+        Else
+            Sensor(SensorSelected).dataX = DUT.ReadScaledValue(Reg("Z_BUF"), 256 * 29 / 64)
         End If
 
         Return retVal
@@ -263,10 +265,11 @@ Public Class adis16227control
             Dim dout As UInteger = 0
             Dim ii As Integer = 0
             Dim dbit_0 As Integer = 0
-            ' Repeats the escape byte write until STATUS bit 7 reads set.
+            ' Repeats the escape byte write until STATUS bit 7 reads set, at most 100 times.
             Do
                 DUT.WriteRegByte(&HE8, &HE8)
                 Thread.Sleep(1)
+                ii += 1
                 dout = DUT.ReadUnsigned(Reg("STATUS"))
                 dbit_0 = CInt((dout And &H80) / 128)
             Loop While dbit_0 = 0 And ii < 100

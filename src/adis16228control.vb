@@ -130,8 +130,8 @@ Public Class adis16228control
         Next
         Me.BFspi.DrActive = False
         pinObject.Bit = 1
-        Me.BFspi.ReadyPin() = pinObject
         pinObject.Invert = True
+        Me.BFspi.ReadyPin() = pinObject
         Select Case axisSelected
             Case adisVibeControlBase.axis.x
                 Sensor(SensorSelected).dataX = tdata

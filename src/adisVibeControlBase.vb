@@ -955,6 +955,7 @@ Public Class adisVibeControlBase
         Dim regValue As Long = DUT.ReadUnsigned(Reg("REC_CTRL1"))
         Dim localRecordMode As Long = regValue And &HFFFC   ' 0xFFFC comes out 1111 1111 1111 1100
         localRecordMode = localRecordMode Or 3
+        BufferWidth = 116
         DUT.WriteUnsigned(Reg("REC_CTRL1"), CUInt(localRecordMode))
 
         ' Stop gate on selected sensor
@@ -1295,7 +1296,7 @@ Public Class adisVibeControlBase
 
     Overridable Sub writeEscape()
         If RecordMode = "Automatic FFT" Then
-            DUT.WriteUnsigned(Reg("COMMAND_S"), 800)
+            DUT.WriteUnsigned(Reg("COMMAND_S"), &H800)
         End If
     End Sub
 

@@ -74,6 +74,18 @@ Public Class CaptureTests
     End Sub
 
     <Fact>
+    Public Sub Adis16000Escape_StopsTheAutomaticCapture()
+        UseStandIn("product = 16000", "sensor = 1, 3, joined", "sensor.REC_CTRL1 = 0x0001")
+        Dim device As adisVibeControlBase = Connect(ControlType.ADIS16000).DUTcommand
+        device.Trigger()
+        Assert.Equal(0UI, DeviceRegister("STATUS") And &H80UI)
+
+        device.writeEscape()
+
+        Assert.NotEqual(0UI, DeviceRegister("STATUS") And &H80UI)
+    End Sub
+
+    <Fact>
     Public Sub Save_WritesTheDataLogOfThePlottedCapture()
         Dim form As FormMain = Capture(ControlType.ADis16227, "Manual FFT", "REC_CTRL = 0x0800", "X = 70, 140", "Y = 7", "Z = 14")
         Dim fileName As String = Path.GetTempFileName()

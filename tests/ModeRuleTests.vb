@@ -19,6 +19,12 @@ Public Class ModeRuleTests
         device.RecordMode = "Unknown"
         Assert.Equal(&HC00UI, DeviceRegister("REC_CTRL1"))
         Assert.Equal(116, device.BufferWidth)
+
+        ' Real time started without the property takes its width too.
+        device.RecordMode = "Manual FFT"
+        device.RealTimeSamplingInitialize()
+        Assert.Equal(&HC03UI, DeviceRegister("REC_CTRL1"))
+        Assert.Equal(116, device.BufferWidth)
     End Sub
 
     <Fact>
@@ -29,6 +35,8 @@ Public Class ModeRuleTests
         Assert.Equal("Extended", device.RecordMode)
         device.RecordMode = "Extended"
         Assert.Equal(3072, device.BufferWidth)
+        Main.ButtonStart.PerformClick()
+        Assert.Equal(3072, Main.plotSeries(0).Length)
         device.RecordMode = "Automatic"
         Assert.Equal(&H6UI, DeviceRegister("CAPT_CTRL"))
         Assert.Equal(1024, device.BufferWidth)
