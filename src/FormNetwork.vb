@@ -165,8 +165,8 @@ Public Class FormNetwork
             End If
         Next
         dg1.ClearSelection()
-        ' Leaves a sensor row selected rather than label row 0.
-        dg1.Item(1, 2).Selected = True
+        ' Leaves a sensor row current rather than label row 0.
+        dg1.CurrentCell = dg1.Item(1, 2)
     End Sub
 
     ''' <summary>
@@ -191,17 +191,17 @@ Public Class FormNetwork
     End Sub
 
     Private Sub dg1_CellClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dg1.CellClick
-        ' Row 0 is the label row, not a sensor, so selection moves to sensor 1.
+        ' Row 0 is the label row, not a sensor, so the current row moves to sensor 1.
         If dg1.CurrentRow.Index = 0 Then
             dg1.ClearSelection()
-            dg1.Item(1, 1).Selected = True
+            dg1.CurrentCell = dg1.Item(1, 1)
         End If
     End Sub
 
     Private Sub dg1_CellMouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellMouseEventArgs) Handles dg1.CellMouseDoubleClick
         If dg1.CurrentRow.Index = 0 Then
             dg1.ClearSelection()
-            dg1.Item(1, 1).Selected = True
+            dg1.CurrentCell = dg1.Item(1, 1)
         End If
     End Sub
 
@@ -234,6 +234,7 @@ Public Class FormNetwork
         End Sub
 
         Public Sub show(ByVal mstr As String)
+            RemoveHandler bt.Click, AddressOf Bt_Click
             AddHandler bt.Click, AddressOf Bt_Click
             mf.Icon = My.Resources.Analog
             mf.MaximizeBox = False

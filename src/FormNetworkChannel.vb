@@ -40,73 +40,77 @@ Public Class FormNetworkChannel
         End If
 
         Busy = True
-        'Set the station identification code for the sensors on the Network
+        Try
+            'Set the station identification code for the sensors on the Network
 
-        Dim sensor As Integer = Nothing
+            Dim sensor As Integer = Nothing
 
-        ' Sensor numbers 1 to 6 are also written below as each sensor's station ID. All sensors
-        ' are set before the base, so the base stays on the old channel until the loop ends.
-        For sensor = 1 To 6
-            If Me.DutCon.SensorsOnNetwork.IsActive(sensor) Then
+            ' Sensor numbers 1 to 6 are also written below as each sensor's station ID. All sensors
+            ' are set before the base, so the base stays on the old channel until the loop ends.
+            For sensor = 1 To 6
+                If Me.DutCon.SensorsOnNetwork.IsActive(sensor) Then
 
-                Me.newText = "sensor " & sensor.ToString
+                    Me.newText = "sensor " & sensor.ToString
 
-                ' The channel, calibration and station ID writes below are meant for this sensor,
-                ' so the selection must come first.
-                Me.DutCon.SensorSelected = sensor
-                System.Threading.Thread.Sleep(1)
+                    ' The channel, calibration and station ID writes below are meant for this sensor,
+                    ' so the selection must come first.
+                    Me.DutCon.SensorSelected = sensor
+                    System.Threading.Thread.Sleep(1)
 
-                'Sets the channel of the sensor.
-                writeChannel(channelNumber, "229")
+                    'Sets the channel of the sensor.
+                    writeChannel(channelNumber, "229")
 
-                System.Threading.Thread.Sleep(10)
-                'Calibration Preperatory Commands
-                Dut.WriteUnsigned(Reg("COMMAND_S"), &H40)
-                Dut.WriteUnsigned(Reg("COMMAND_16K"), &H2)
-                System.Threading.Thread.Sleep(800)
-                'Calibration
-                Dut.WriteUnsigned(Reg("COMMAND_S"), &H80)
-                Dut.WriteUnsigned(Reg("COMMAND_16K"), &H2)
+                    System.Threading.Thread.Sleep(10)
+                    'Calibration Preperatory Commands
+                    Dut.WriteUnsigned(Reg("COMMAND_S"), &H40)
+                    Dut.WriteUnsigned(Reg("COMMAND_16K"), &H2)
+                    System.Threading.Thread.Sleep(800)
+                    'Calibration
+                    Dut.WriteUnsigned(Reg("COMMAND_S"), &H80)
+                    Dut.WriteUnsigned(Reg("COMMAND_16K"), &H2)
 
-                'I wasn't waiting long enough at 500, but 800 sec
-                System.Threading.Thread.Sleep(800)
-                'Writes the Station ID into the sensor.
-                Dut.WriteUnsigned(Reg("COMMAND_DATA_BUF"), sensor)
-                System.Threading.Thread.Sleep(10)
-                'Programs the sensor with the Data in the data buffer (the station ID)
-                Dut.WriteUnsigned(Reg("COMMAND_16K"), &H100)
-                System.Threading.Thread.Sleep(1)
-                'Resets the TX to 8 bit, hopefully resets the TX channel. ( GPO reset )
-                Dut.WriteUnsigned(Reg("GPO_CTRL"), &H8)
+                    'I wasn't waiting long enough at 500, but 800 sec
+                    System.Threading.Thread.Sleep(800)
+                    'Writes the Station ID into the sensor.
+                    Dut.WriteUnsigned(Reg("COMMAND_DATA_BUF"), sensor)
+                    System.Threading.Thread.Sleep(10)
+                    'Programs the sensor with the Data in the data buffer (the station ID)
+                    Dut.WriteUnsigned(Reg("COMMAND_16K"), &H100)
+                    System.Threading.Thread.Sleep(1)
+                    'Resets the TX to 8 bit, hopefully resets the TX channel. ( GPO reset )
+                    Dut.WriteUnsigned(Reg("GPO_CTRL"), &H8)
 
-                ' The sensor is now on the new channel and is dropped from the active list.
-                ' SensorDetectAll at the end finds it again.
-                Me.DutCon.SensorsOnNetwork.setNotActive(sensor)
-                System.Threading.Thread.Sleep(100)
-            End If
-        Next
+                    ' The sensor is now on the new channel and is dropped from the active list.
+                    ' SensorDetectAll at the end finds it again.
+                    Me.DutCon.SensorsOnNetwork.setNotActive(sensor)
+                    System.Threading.Thread.Sleep(100)
+                End If
+            Next
 
-        'This section sets the base
+            'This section sets the base
 
-        Me.newText = "Base"
+            Me.newText = "Base"
 
-        'Sets the channel of the Base
-        writeChannel(channelNumber, "16K")
+            'Sets the channel of the Base
+            writeChannel(channelNumber, "16K")
 
-        'Then Calibrates the Base
-        Dut.WriteUnsigned(Reg("COMMAND_16K"), &H40)
-        Threading.Thread.Sleep(500)
-        ' The base gets the same 0x40 then 0x80 calibration pair as the sensors, but sent straight
-        ' to COMMAND_16K.
-        Dut.WriteUnsigned(Reg("COMMAND_16K"), &H80)
-        Threading.Thread.Sleep(500)
+            'Then Calibrates the Base
+            Dut.WriteUnsigned(Reg("COMMAND_16K"), &H40)
+            Threading.Thread.Sleep(500)
+            ' The base gets the same 0x40 then 0x80 calibration pair as the sensors, but sent straight
+            ' to COMMAND_16K.
+            Dut.WriteUnsigned(Reg("COMMAND_16K"), &H80)
+            Threading.Thread.Sleep(500)
 
-        'Detects the sensors on the network, makes adding an extra connection unectecessary.
-        Me.DutCon.SensorDetectAll()
-        'In the network screen, changes the channel displayed to relect the sensors new channel
-        FormNetwork.dgUpdate()
-        ' Re-enables the input controls and allows the dialog to close again.
-        Busy = False
+            'Detects the sensors on the network, makes adding an extra connection unectecessary.
+            Me.DutCon.SensorDetectAll()
+            'In the network screen, changes the channel displayed to relect the sensors new channel
+            FormNetwork.dgUpdate()
+        Finally
+            ' Re-enables the input controls and allows the dialog to close again, also when a
+            ' device call fails.
+            Busy = False
+        End Try
 
     End Sub
 
@@ -223,6 +227,7 @@ Public Class FormNetworkChannel
         End Get
         Set(ByVal value As String)
             Dim original As String = "Setting Network Channel"
+            _newText = value
             ' For example, "sensor 3" shows "Setting Network Channel sensor 3".
             LabelBusy.Text = original & " " & value
             Me.Refresh()

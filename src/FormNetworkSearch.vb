@@ -59,7 +59,8 @@ Public Class FormNetworkSearch
         Me.LabelSearching.Visible = True
         SearchInProgress = True
         channelChanged = True
-        clearAllCellData()
+        ' A Resume keeps the results of the channels already scanned.
+        If channelNum = 0 Then clearAllCellData()
 
         ' Ends on Pause or after channel 50. channelNum is kept, so Resume carries on from the
         ' next channel.

@@ -34,14 +34,23 @@ Public Class NetworkTests
                                       Click(f, 3, f.ButtonRemoveSensorPreserveID)
                                       f.ButtonDetectAll.PerformClick()
                                       seen.Add(ActiveRows(f))
+                                      ' With no click, the buttons act on the highlighted sensor 2.
+                                      seen.Add(f.dg1.SelectedCells(0).RowIndex.ToString())
+                                      f.ButtonRemoveSensorPreserveID.PerformClick()
+                                      seen.Add(ActiveRows(f))
+                                      ' A click on the label row makes it current, then the grid raises CellClick: sensor 1 is meant.
+                                      f.dg1.CurrentCell = f.dg1(1, 0)
+                                      GetType(DataGridView).GetMethod("OnCellClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f.dg1, {New DataGridViewCellEventArgs(1, 0)})
+                                      f.ButtonRemoveSensor.PerformClick()
                                       f.DialogResult = DialogResult.OK
                                   End Sub)
 
         Main.NetworkToolStripMenuItem.PerformClick()
 
-        Assert.Equal({"1,2", "1,2", "1,2,5", "1,5", "5", "2,5"}, seen)
+        Assert.Equal({"1,2", "1,2", "1,2,5", "1,5", "5", "2,5", "2", "5"}, seen)
         Assert.Equal({"Sensor # ( 5 ) was added to the network", "Sensor # ( 1 ) is already active.",
-                      "Sensor # ( 1 ) is Not on the Network.", "Sensor # ( 3 ) is Not on the Network."}, Messages)
+                      "Sensor # ( 1 ) is Not on the Network.", "Sensor # ( 3 ) is Not on the Network.",
+                      "Sensor # ( 1 ) is Not on the Network."}, Messages)
     End Sub
 
     <Fact>
@@ -99,6 +108,7 @@ Public Class NetworkTests
         Connect(ControlType.ADIS16000)
         Dim shownChannel As String = Nothing
         Dim baseAfterRefusals As UInteger
+        Dim usableAfterFailure As Boolean
         Dim seen As String = Nothing
         OnceShown(Of FormNetwork)(Sub(f)
                                       OnceShown(Of FormNetworkChannel)(Sub(c)
@@ -108,7 +118,18 @@ Public Class NetworkTests
                                                                                c.ButtonSetChannel.PerformClick()
                                                                            Next
                                                                            baseAfterRefusals = DeviceRegister("TX_POWER_CTRL_16K")
+                                                                           ' The board is gone: the first register access throws.
+                                                                           Dim device As adisInterface.IDutInterface = Dut
+                                                                           Dut = Nothing
                                                                            c.TextBoxChannel.Text = "7"
+                                                                           Try
+                                                                               c.ButtonSetChannel.PerformClick()
+                                                                           Catch ex As NullReferenceException
+                                                                           End Try
+                                                                           Dut = device
+                                                                           usableAfterFailure = c.ButtonSetChannel.Enabled And Not c.Busy
+                                                                           ' So that the dialog closes even where the failure left it busy.
+                                                                           c.Busy = False
                                                                            c.ButtonSetChannel.PerformClick()
                                                                            c.DialogResult = DialogResult.OK
                                                                        End Sub)
@@ -124,6 +145,7 @@ Public Class NetworkTests
         Assert.Equal({"Channel number must be a unitary integer.", "Channel number must be a unitary integer.",
                       "ERROR, channelNumber > 50; sub writeChannel"}, Messages)
         Assert.Equal(&HC31FUI, baseAfterRefusals)
+        Assert.True(usableAfterFailure)
         Assert.Equal(&H71FUI, DeviceRegister("TX_POWER_CTRL_16K"))
         Assert.Equal("1,2,4", seen)
     End Sub
@@ -156,7 +178,7 @@ Public Class NetworkTests
 
         Main.NetworkToolStripMenuItem.PerformClick()
 
-        Assert.Equal({"Resume: 1,na,na,na,na,na ,,,,, ,,,,,", "Resume: ,,,,, na,na,3,na,na,na ,,,,,"}, grids)
+        Assert.Equal({"Resume: 1,na,na,na,na,na ,,,,, ,,,,,", "Resume: 1,na,na,na,na,na na,na,3,na,na,na ,,,,,"}, grids)
         Assert.Contains("The adis16000 channel has been set to ( 1 )", Assert.Single(Messages))
         Assert.Equal(&H100UI, DeviceRegister("TX_POWER_CTRL_16K"))
         Assert.Equal("3", seen)
