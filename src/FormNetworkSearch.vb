@@ -111,7 +111,7 @@ Public Class FormNetworkSearch
     Public Sub setChannel(ByVal channelNum As Integer)
         Dim TX_POWER_CTRL_16kRegisterValue As UInt32 = 0 '0 = rx, 1 = tx
         Dim TX_enable As UInt32 = 0 ' enable 
-        Dim channel_Num As UInt32 = 0 ' channel number
+        Dim newTxCntrl As UInt32 = 0 ' new TX_POWER_CTRL_16K value
         ' FormClosing cancels any close while this is False, so the dialog can't shut between the
         ' channel write and the commands that follow it.
         allowFormClose = False 'do not allow form to close until Write is completed
@@ -128,14 +128,14 @@ Public Class FormNetworkSearch
         ' changes.
         TX_enable = TX_POWER_CTRL_16kRegisterValue And 31
         'channel setting 
-        channel_Num = channelNum * 256.0 ' set the channel with the channelNum
+        newTxCntrl = channelNum * 256.0 ' set the channel with the channelNum
         ' The channel sits from bit 8 up. For example, channel 7 gives 7 * 256 = 1792, and the
         ' kept low bits are ORed in.
-        channel_Num = channel_Num Or TX_enable
+        newTxCntrl = newTxCntrl Or TX_enable
 
         ' write the new value; enable this channel of the DUT
         System.Threading.Thread.Sleep(10)
-        Dut.WriteUnsigned(Reg("TX_POWER_CTRL_16K"), channel_Num)
+        Dut.WriteUnsigned(Reg("TX_POWER_CTRL_16K"), newTxCntrl)
         Dut.WriteUnsigned(Reg("COMMAND_16K"), 64UI)
 
         ' allow extra time for command to work - 125 ms command average
@@ -160,7 +160,7 @@ Public Class FormNetworkSearch
     End Function
 
 
-    Private Sub ButtonCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonPause.Click
+    Private Sub ButtonPause_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonPause.Click
         SearchInProgress = False
         Me.Refresh()
     End Sub

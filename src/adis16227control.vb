@@ -315,22 +315,22 @@ Public Class adis16227control
 
     Public Shadows Sub RecInfo_Read()
         'read REC_INFO1
-        Dim ix As UInteger
-        ix = DUT.ReadUnsigned(Reg("REC_INFO"))
+        Dim info1 As UInteger
+        info1 = DUT.ReadUnsigned(Reg("REC_INFO"))
         'read FFT_AVG
         Dim info2 As UInteger = DUT.ReadUnsigned(Reg("FFT_AVG"))
-        RecInfo_Decode(ix, info2)
+        RecInfo_Decode(info1, info2)
         
     End Sub
     Public Sub RecInfo_Decode(ByVal Info1 As UInteger, ByVal Info2 As UInteger)
-        Dim mmm As Double = &H3000
-        mmm = &HC000
+        Dim mask As Double = &H3000
+        mask = &HC000
         ' Bits 15:14 of REC_INFO select the sample rate option. For example, Info1 = &H8000 gives
-        ' op 2, which sets Fmax to 783.
-        Dim op As Single = CInt((Info1 And (mmm)) / (&H4000))
+        ' option 2, which sets Fmax to 783.
+        Dim sampleRateOpt As Single = CInt((Info1 And (mask)) / (&H4000))
         Dim fmaxBase As Single = 100189
 
-        Select Case op
+        Select Case sampleRateOpt
             Case 0
                 RecInfo.sampleRateOpt = 0
                 RecInfo.Fmax = 26000
@@ -347,11 +347,11 @@ Public Class adis16227control
 
 
         'decode the decimate rate (measurement Range)
-        mmm = &HC00
+        mask = &HC00
         ' Bits 11:10 select the range. For example, Info1 = &H0800 gives 2, which means 20 g. A
         ' value outside 0 to 3 cannot occur after the mask, so RangeG always gets set.
-        Dim rcc As Double = (Info1 And (mmm)) / (&H400)
-        Select Case rcc
+        Dim rangeCode As Double = (Info1 And (mask)) / (&H400)
+        Select Case rangeCode
             Case 0
                 RecInfo.RangeG = 1
             Case 1
@@ -363,9 +363,9 @@ Public Class adis16227control
         End Select
     End Sub
 
-    Private Function decodeCTRL2range(ByVal rcc As Double) As Integer
+    Private Function decodeCTRL2range(ByVal rangeCode As Double) As Integer
         'decode the decimate rate (measurement Range)
-        Select Case rcc
+        Select Case rangeCode
             Case 0
                 Return 1
             Case 1
@@ -463,15 +463,15 @@ Public Class adis16227control
 
     Public Sub ReadBuffers()
         Dim mlsbPerG As Double = 1
-        Dim fftScaleFactor As Boolean = True
+        Dim signedness As Boolean = True
         If RecordMode = "Manual FFT" Or _
              RecordMode = "Automatic FFT" Then
-            fftScaleFactor = False
+            signedness = False
         End If
 
-        Reg("X_BUF").IsTwosComp = fftScaleFactor
-        Reg("Y_BUF").IsTwosComp = fftScaleFactor
-        Reg("Z_BUF").IsTwosComp = fftScaleFactor
+        Reg("X_BUF").IsTwosComp = signedness
+        Reg("Y_BUF").IsTwosComp = signedness
+        Reg("Z_BUF").IsTwosComp = signedness
 
         'Automatic FFT 2 levels
         'Manual and Auto FFT one level

@@ -148,23 +148,23 @@ Public Class adis16228control
 
         Return tflag
     End Function
-    Private Function decodeCTRL2range(ByVal rcc As Double) As Integer
-        Dim rccint As Integer
+    Private Function decodeCTRL2range(ByVal rangeCode As Double) As Integer
+        Dim rangeG As Integer
         ' Codes 0 to 3 map to 1, 5, 10 and 20, the RangeG values ReadBuffers expects. Any other
         ' code, including a non-integer, falls back to 1.
-        Select Case rcc
+        Select Case rangeCode
             Case 0
-                rccint = 1
+                rangeG = 1
             Case 1
-                rccint = 5
+                rangeG = 5
             Case 2
-                rccint = 10
+                rangeG = 10
             Case 3
-                rccint = 20
+                rangeG = 20
             Case Else
-                rccint = 1
+                rangeG = 1
         End Select
-        Return rccint
+        Return rangeG
     End Function
     Public Overloads Property RecordMode() As String
         Get
@@ -251,7 +251,7 @@ Public Class adis16228control
         Reg.Item("Z_BUF").IsTwosComp = True
     End Sub
     Public Function waitForDRstatusLevel() As Boolean
-        Dim ncounterSAtart As Integer = 0
+        Dim loopCount As Integer = 0
         Dim tdata As UInt32
         Dim tFlag As Boolean = True
         tFlag = True
@@ -262,7 +262,7 @@ Public Class adis16228control
             If (tdata And &H80) / &H80 = 1 Then
                 tFlag = False
             End If
-            ncounterSAtart += 1
+            loopCount += 1
         End While
 
         ' Returns True even when ended by userCancel, so callers must check userCancel themselves.
@@ -311,20 +311,20 @@ Public Class adis16228control
     Public Function waitForGPIO2Levels() As Boolean
         Dim tFlag As Boolean = True
         GPIO.configOutput(2)
-        Dim t As New gpioBit(GPIO, 2)
-        t.configInput()
-        Dim ncounterSAtart As Integer = 0
+        Dim gpioTrigBit As New gpioBit(GPIO, 2)
+        gpioTrigBit.configInput()
+        Dim loopCount As Integer = 0
         Dim valread As Boolean = True
         ' Resets userCancel, discarding any cancel requested before this call.
         Me.userCancel = False
         ' Waits for pin 2 to go high, then for it to go low again.
         Do
-            valread = t.Read
-            ncounterSAtart += 1
+            valread = gpioTrigBit.Read
+            loopCount += 1
         Loop Until valread Or Me.userCancel
         While valread And Not Me.userCancel
-            valread = t.Read
-            ncounterSAtart += 1
+            valread = gpioTrigBit.Read
+            loopCount += 1
         End While
         ' True only when a full high-then-low pulse was seen without cancel.
         tFlag = Not valread

@@ -321,7 +321,7 @@ Public Class adisVibeControlBase
         ' 10, 5 or 1 g.
         mask = 3 * 2 ^ 10
         Dim rangeCode As Double = (Info1 And mask) / 2 ^ 10
-        Dim rangeCodeAs10FSessions As Single
+        Dim fmaxBase As Single
         Select Case rangeCode
             Case 0
                 RecInfo.RangeG = 20
@@ -338,24 +338,24 @@ Public Class adisVibeControlBase
         ' AvgCnt is the low four bits of Info2, so it lies between 0 and 15.
         RecInfo.AvgCnt = (Info2 And mask) / 2 ^ 0
 
-        rangeCodeAs10FSessions = 10240
+        fmaxBase = 10240
         ' Fmax halves for each step of AvgCnt: an AvgCnt of 2 gives 10240 / 4 = 2560.
-        RecInfo.Fmax = rangeCodeAs10FSessions / 2 ^ RecInfo.AvgCnt
+        RecInfo.Fmax = fmaxBase / 2 ^ RecInfo.AvgCnt
         mask = 2 ^ 2 - 1
     End Sub
 
     ' Structure alarmStructure 'frequencyHigh:16 frequencyLow:16 X1:16 X2:16 Y1:16 Y2:16 Z1:16 Z2:16
     Public Overridable Function AlarmsReadAll() As AlarmsClass.LsbValuesArray()
-        Dim alarmBufferSROne(3) As AlarmsClass.LsbValuesArray
+        Dim alarmBuffers(3) As AlarmsClass.LsbValuesArray
         Dim returnValue As UInt32 = 0
         Dim almPntr As UInt32 = 0
         Dim sampleFactorMultiplyer As UInt32 = 0
         Dim levelIndexReg As UInt32 = 0
 
-        alarmBufferSROne(0) = New AlarmsClass.LsbValuesArray
-        alarmBufferSROne(1) = New AlarmsClass.LsbValuesArray
-        alarmBufferSROne(2) = New AlarmsClass.LsbValuesArray
-        alarmBufferSROne(3) = New AlarmsClass.LsbValuesArray
+        alarmBuffers(0) = New AlarmsClass.LsbValuesArray
+        alarmBuffers(1) = New AlarmsClass.LsbValuesArray
+        alarmBuffers(2) = New AlarmsClass.LsbValuesArray
+        alarmBuffers(3) = New AlarmsClass.LsbValuesArray
 
 
         ' The target sensor must be in COMMAND_DATA_BUF before the command is written. The 220 ms
@@ -367,9 +367,9 @@ Public Class adisVibeControlBase
 
         ' The array index is the SRO option, from 0 to 3.
         For ii = 0 To 3
-            alarmBufferSROne(ii) = AlarmsReadSRO(ii)
+            alarmBuffers(ii) = AlarmsReadSRO(ii)
         Next
-        Return alarmBufferSROne
+        Return alarmBuffers
     End Function
     Public Overridable Function AlarmsReadSRO(ByVal SROpt As Integer) As AlarmsClass.LsbValuesArray
         '' returns an array of alarm limits in raw LSB form that are read from the device flash memory.
@@ -1253,17 +1253,17 @@ Public Class adisVibeControlBase
 #End Region
 
 
-    Protected u As Integer = 256
+    Private _bufferWidth As Integer = 256
 
     ''' <summary>
     ''' The default is 256 until a mode is set.
     ''' </summary>
     Property BufferWidth() As Integer
         Get
-            Return u
+            Return _bufferWidth
         End Get
         Set(ByVal value As Integer)
-            u = value
+            _bufferWidth = value
         End Set
     End Property
 
