@@ -210,13 +210,6 @@ Public Class FormNetwork
         FormNetworkChannel.ShowDialog()
     End Sub
 
-    Private Sub FormNetwork_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
-        Dim mm As Integer
-
-        mm = 2
-
-    End Sub
-
     Private Sub ButtonSearchChannels_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonSearchChannels.Click
         FormNetworkSearch.ShowDialog(DUTcommand)
     End Sub

@@ -47,7 +47,6 @@ Public Class FormNetworkSearch
             clearAllCellData()
         End If
         ' start search
-        Dim sensor As Integer = 1
         Dim searchSensorId As Integer
         Dim originalSensorNum As Integer
         ' The sensor selection is restored once the loop ends.

@@ -119,7 +119,7 @@ Public Class adis16223control
                         writeCommand("Record start/stop")
                         DrPinWaitOneLevel()
                     Case "Extended"
-                        BufferWidth = CInt(3 * 1024)
+                        BufferWidth = 3 * 1024
                         writeCommand("Record start/stop")
                         DrPinWaitOneLevel()
                     Case Else
@@ -186,7 +186,7 @@ Public Class adis16223control
                     writeCommand("Capture Mode Event")   'sets CAPT_EN and CAPT_AUTO to 1:0
                 Case "Extended"
                     ' Extended holds three buffers' worth, 3 * 1024 = 3072 samples per axis.
-                    BufferWidth = CInt(3 * 1024)
+                    BufferWidth = 3 * 1024
                     writeCommand("Capture Mode Extended")   'sets CAPT_EN and CAPT_AUTO to 1:1
                 Case Else
                     Dim msg As String = "adis16223control.RecordMode()" & "Set" & "; No record mode String match."
@@ -325,7 +325,6 @@ Public Class adis16223control
     Public Overrides Function GetDataLogText(ByVal delim As String) As List(Of String)
         ' The header is the first line, so a 1024-sample capture gives 1025 lines.
         Dim outputString As New List(Of String)
-        Dim captureCtrl As UInteger = 0
         Dim recordCount As Integer = 0
         Dim i As Integer = 0
 

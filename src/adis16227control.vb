@@ -133,8 +133,7 @@ Public Class adis16227control
             'set default values of registers
 
             'set digital Input/Output configuration and control register values 
-            Dim tmp16 As UShort = Convert.ToUInt16(&HD)
-            DUT.WriteUnsigned(Reg("DIO_CTRL"), tmp16)
+            DUT.WriteUnsigned(Reg("DIO_CTRL"), &HD)
 
             SensorsOnNetwork.setActive(1)
             FormMain.recordModeShow()
@@ -149,7 +148,6 @@ Public Class adis16227control
 
     Public Shadows Function waitForRealTimeData() As Boolean
         Dim retVal As Boolean = True
-        Dim StatusCaptureComplete As Boolean = False
         retVal = waitForGPIO()
 
         ' The pointer is reset so the read starts at the first buffer entry.
@@ -180,10 +178,6 @@ Public Class adis16227control
 
     Public Overridable Shadows Function AlarmsReadAll() As AlarmsClass.LsbValuesArray()
         Dim lsbs(3) As AlarmsClass.LsbValuesArray
-        Dim pntr As UInteger = 0
-        Dim sroBits As UInteger = 0
-        Dim alarmNum As UInteger = 0
-        Dim regValue As UInteger = 0
         lsbs(0) = New AlarmsClass.LsbValuesArray
         lsbs(1) = New AlarmsClass.LsbValuesArray
         lsbs(2) = New AlarmsClass.LsbValuesArray
@@ -225,11 +219,9 @@ Public Class adis16227control
     End Function
 
     Public Overridable Shadows Sub AlarmsWrite(ByVal aLsbs() As AlarmsClass.LsbValuesArray)
-        Dim lsbs(3) As AlarmsClass.LsbValuesArray
         Dim pntr As UInteger = 0
         Dim sroBits As UInteger = 0
         Dim alarmNum As Integer = 0
-        Dim regValue As UInteger = 0
         ' Sent once before any alarm writes. The 220 ms wait follows it before the pointer is
         ' used.
         DUT.WriteUnsigned(Reg("COMMAND"), &H200)
@@ -323,12 +315,10 @@ Public Class adis16227control
         
     End Sub
     Public Sub RecInfo_Decode(ByVal Info1 As UInteger, ByVal Info2 As UInteger)
-        Dim mask As Double = &H3000
-        mask = &HC000
+        Dim mask As Double = &HC000
         ' Bits 15:14 of REC_INFO select the sample rate option. For example, Info1 = &H8000 gives
         ' option 2, which sets Fmax to 783.
         Dim sampleRateOpt As Single = CInt((Info1 And (mask)) / (&H4000))
-        Dim fmaxBase As Single = 100189
 
         Select Case sampleRateOpt
             Case 0
@@ -379,9 +369,7 @@ Public Class adis16227control
         End Select
     End Function
     Public Overridable Shadows Function readSelectedAxis(ByVal reglist As IEnumerable(Of RegMapClasses.RegClass), ByVal nSamples As UInteger) As Double()
-        Dim tmp(-1) As Double
-        tmp = DUT.ReadScaledValue(reglist, nSamples)
-        Return tmp
+        Return DUT.ReadScaledValue(reglist, nSamples)
     End Function
     Public Shadows Property RecordMode() As String
         Get
@@ -571,7 +559,6 @@ Public Class adis16227control
         'writing scaled buffer values to file
         valList.Add("Sample #" & delim & "X axis" & delim & "Y axis" & delim & "Z axis")
         Dim buffSamples As Integer = 0
-        Dim sNum As Integer = 0
 
         ' One row is written per dataX element, numbered from 1. dataY and dataZ are indexed over
         ' the same range.

@@ -27,13 +27,10 @@ Public Class adis16228control
             SensorSelected = 1
 
             Me.Sensor(1) = New adisVibeControlBase.SensorClass
-            Dim tPin As AdisApi.PortType = Me.BFspi.ReadyPin.Port
             Me.GPIO.configInput(2)
             Me.bfDRpin = New gpioBit(GPIO, 2)
             Me.bfDRpin.configInput()
             Dim tval As Boolean = bfDRpin.Read
-
-            Dim num As Short = 1
 
 
         Catch ex As Exception
@@ -68,8 +65,7 @@ Public Class adis16228control
             ' 2,400,000 Hz SCLK with 50 stall cycles between words.
             Spi.SclkFrequency = 2400000
             Spi.StallCycles = 50
-            Dim tstart As UInt16 = 13
-            DUT.WriteUnsigned(Reg.Item("DIO_CTRL"), tstart)
+            DUT.WriteUnsigned(Reg.Item("DIO_CTRL"), 13)
             writeCommand("DIO1 busy indicator")
             writeCommand("DIO1 pol. active high")
             writeCommand("DIO2 busy indicator")
@@ -103,7 +99,6 @@ Public Class adis16228control
         Dim tdata(count - 1) As Double
         Dim scaledDataArray(1) As Double
         Dim Bf2_gpio As Boolean = bfDRpin.Read
-        Dim readypin_invert_back As Boolean
         Dim pinObject As PinObject = Me.BFspi.ReadyPin()
         pinObject.Bit = 1
         pinObject.Invert = False

@@ -63,7 +63,7 @@ Public Class adisVibeControlBase
         y
         z
     End Enum
-    Public Property axisSelected As axis = New axis
+    Public Property axisSelected As axis = axis.x
     ''' <summary>
     ''' Seven slots are allocated. Sensors are numbered 1 to 6, and slot 0 is created but not used
     ''' by the sensor loops.
@@ -177,9 +177,6 @@ Public Class adisVibeControlBase
                         End If
                     Next
                 End If
-            End If
-            If value > 2 Then
-                Dim totoro As Integer = 1
             End If
         End Set
     End Property
@@ -347,10 +344,6 @@ Public Class adisVibeControlBase
     ' Structure alarmStructure 'frequencyHigh:16 frequencyLow:16 X1:16 X2:16 Y1:16 Y2:16 Z1:16 Z2:16
     Public Overridable Function AlarmsReadAll() As AlarmsClass.LsbValuesArray()
         Dim alarmBuffers(3) As AlarmsClass.LsbValuesArray
-        Dim returnValue As UInt32 = 0
-        Dim almPntr As UInt32 = 0
-        Dim sampleFactorMultiplyer As UInt32 = 0
-        Dim levelIndexReg As UInt32 = 0
 
         alarmBuffers(0) = New AlarmsClass.LsbValuesArray
         alarmBuffers(1) = New AlarmsClass.LsbValuesArray
@@ -413,11 +406,9 @@ Public Class adisVibeControlBase
     End Function
 
     Public Overridable Sub AlarmsWrite(ByVal aLsbs() As AlarmsClass.LsbValuesArray)
-        Dim alarmsRaw(3) As AlarmsClass.LsbValuesArray
         Dim almPntr As UInt32 = 0
         Dim sampleFactorMultiplyer As UInt32 = 0
         Dim levelIndexReg As Integer = 0
-        Dim returnValue As UInt32 = 0
         Dim WriteCommandValue As UInt32 = 4096UI  '4096 = 0x1000 = writes data to flash state
         Dim flashCommandValue As UInt32 = 1024UI   ' 1024 = 0x0400 = Flash Sensor
 
@@ -463,15 +454,13 @@ Public Class adisVibeControlBase
         RecInfo_Decode(Info1, Info2)
     End Sub
     Public Overridable Function readSelectedAxis(ByVal reglist As IEnumerable(Of RegMapClasses.RegClass), ByVal nSamples As UInt32) As Double()
-        Dim returnBuf As Double() = New Double() {}
-        returnBuf = DUT.ReadScaledValue(reglist, nSamples)
-        Return returnBuf
+        Return DUT.ReadScaledValue(reglist, nSamples)
     End Function
     Public Overridable Property RecordMode() As String
         Get
 
             Dim value As UInt32 = 0
-            Dim mask As Long = CLng(3)
+            Dim mask As Long = 3
             ' Every Get reads REC_CTRL1 from the selected sensor, so each comparison against
             ' RecordMode is one device read.
             value = DUT.ReadUnsigned(Me.Reg("REC_CTRL1"))
@@ -489,7 +478,6 @@ Public Class adisVibeControlBase
             Return _recordMode
         End Get
         Set(ByVal value As String)
-            Dim initSensorSelected As Integer = sensorSelected
             _recordMode = value
 
             Dim regValue As Long = DUT.ReadUnsigned(Me.Reg("REC_CTRL1"))
@@ -522,8 +510,6 @@ Public Class adisVibeControlBase
 #Region "initializeDUT, SensorAdd, SensorRemovePreserveID, SensorEraseNetID, SensorDetectAll, TestSensor, AlarmStatusRead, StatusRead"
 
     Overridable Sub initializeDUT(ByVal prodNumber As Integer, ByRef Spi As iSensorSpi)
-
-        Dim myMsg As New FormMessage
 
         Dim prodId As UInt32 = DUT.ReadUnsigned(Reg("PROD_ID_16K"))
         Dim scratchDvalue As UInt32 = 0
@@ -585,8 +571,6 @@ Public Class adisVibeControlBase
     End Sub
 
     Overridable Sub SensorAdd(ByVal sID As Integer)
-        Dim i As Integer = 0
-        Dim testResults As Boolean = False
         Dim myMsg As New FormMessage
 
         DUT.WriteUnsigned(Reg("COMMAND_16K"), &H1)
@@ -597,8 +581,7 @@ Public Class adisVibeControlBase
 
         ' TestSensor is called for its side effects: it updates the active list and shows the
         ' outcome.
-        If testResults = TestSensor(sID) Then
-        End If
+        TestSensor(sID)
 
     End Sub 'starts a sensor - writes sensor config buf to this one and incriments the sensorcount
     'Stops a sensor - resets the sensor config buf value for the 0 place holder member
@@ -617,7 +600,7 @@ Public Class adisVibeControlBase
         Dim myMsg As New FormMessage
         DUT.WriteUnsigned(Reg("COMMAND_DATA_BUF"), CUInt(sID))
         Threading.Thread.Sleep(1)
-        DUT.WriteUnsigned(Reg("COMMAND_16K"), CUInt(&H8000))
+        DUT.WriteUnsigned(Reg("COMMAND_16K"), &H8000)
         myMsg.ShowMessage("Sensor #" & sID.ToString & " network ID erased", 1)
         myMsg.Close()
         SensorsOnNetwork.setNotActive(sID)
@@ -869,8 +852,6 @@ Public Class adisVibeControlBase
 
     Private Sub ReadScaledBufferData(ByVal sID As Integer)
         Dim tempBuf As Double() = New Double(255) {}
-        Dim timeNow As TimeSpan
-        timeNow = Now.TimeOfDay 'milliseconds
         ' This leaves sensorSelected at sID. Callers that loop over sensors restore it themselves.
         sensorSelected = sID
         ' FFT buffers hold unsigned magnitudes, so two's complement decoding is turned off for
@@ -1086,19 +1067,11 @@ Public Class adisVibeControlBase
                 SensorsOnNetwork.setNewData(kk - 7)
             End If
         Next kk
-        Dim test1 As Boolean = SensorsOnNetwork.hasNewData(1)
-        Dim test2 As Boolean = SensorsOnNetwork.hasNewData(2)
-        Dim test3 As Boolean = SensorsOnNetwork.hasNewData(3)
-        Dim test4 As Boolean = SensorsOnNetwork.hasNewData(4)
-        Dim test5 As Boolean = SensorsOnNetwork.hasNewData(5)
-        Dim test6 As Boolean = SensorsOnNetwork.hasNewData(6)
 
     End Sub
 
     Sub PeriodicModeSet(ByVal upDateSec As Integer)
         Dim initSensorSelected As Integer = sensorSelected
-        Dim UpdateNSec As Integer = 0
-        UpdateNSec = upDateSec
 
         For sID = 1 To 6
             If SensorsOnNetwork.IsActive(sID) Then
@@ -1107,7 +1080,7 @@ Public Class adisVibeControlBase
                 ' Setting the mode through the property also sets BufferWidth to 256.
                 RecordMode = "Automatic FFT"
 
-                DUT.WriteUnsigned(Reg("UPDT_INTERVAL"), CUInt(UpdateNSec))        ' selects the update interval
+                DUT.WriteUnsigned(Reg("UPDT_INTERVAL"), CUInt(upDateSec))        ' selects the update interval
                 ' A scale code of 3 makes UPDT_INTERVAL count whole seconds, so 10 gives 10 s.
                 DUT.WriteUnsigned(Reg("INTERVAL_SCL"), &H3)
                 DUT.WriteUnsigned(Reg("COMMAND_S"), &H800)   ' writes on all pages enable bit = 1
@@ -1166,9 +1139,7 @@ Public Class adisVibeControlBase
                 sValues.Add(sampleId.ToString & delim & strSampleValue.ToString) 'array filled
             Next
         Else
-            Dim hg As UInt32
-            hg = CUInt(sensorSelected)
-            sValues.Add("Sensor #" & delim & hg.ToString)
+            sValues.Add("Sensor #" & delim & sensorSelected.ToString)
 
             ' All register values in the header are read from the selected sensor's page.
             readValue = DUT.ReadUnsigned(Reg("REC_INFO1"))
@@ -1239,8 +1210,6 @@ Public Class adisVibeControlBase
             ' An unknown key or register label ends up in the message box and is not rethrown.
             cmd = cmdCollection(cmdKey)
             Dim cmdReg = Me.Reg(cmd.RegLabel)
-            ' The value in readBack is not passed to the write.
-            Dim readBack As Boolean = cmd.Delay > 500
             DUT.WriteCommand(cmdReg, cmd)
 
         Catch ex As Exception
